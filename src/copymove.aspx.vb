@@ -52,18 +52,18 @@ Partial Class passwords_Shared_copymove
 
         FilterCriteria = FilterCriteria.ToLower()
 
-        If Session("CopyMoveViewAllLists") = True Or Session("NavigatedFromAdministration") = "True" Then
-            dataTable = PasswordList.QueryPasswordListAccess_All(FilterCriteria, exactMatchSearchText)
-        Else
-            dataTable = PasswordList.QueryPasswordListsNavTree(FilterCriteria, exactMatchSearchText, "False", Session("NavTreeNodeLimit"))
-        End If
-
         '' this handles exact matches which are activated with speechmarks
         If (Left(FilterCriteria, 1) = """" And Right(FilterCriteria, 1) = """") Then
             exactMatchSearchText = True
 
             FilterCriteria = FilterCriteria.TrimStart(New [Char]() {""""c})
             FilterCriteria = FilterCriteria.TrimEnd(New [Char]() {""""c})
+        End If
+
+        If Session("CopyMoveViewAllLists") = True Or Session("NavigatedFromAdministration") = "True" Then
+            dataTable = PasswordList.QueryPasswordListAccess_All(FilterCriteria, exactMatchSearchText)
+        Else
+            dataTable = PasswordList.QueryPasswordListsNavTree(FilterCriteria, exactMatchSearchText, "False", Session("NavTreeNodeLimit"))
         End If
 
         finalDataSource = New List(Of SiteDataItem)
