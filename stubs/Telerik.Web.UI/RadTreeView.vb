@@ -131,7 +131,7 @@ Namespace Telerik.Web.UI
             Return node
         End Function
 
-        Friend Sub Render(writer As HtmlTextWriter, tree As RadTreeView)
+        Friend Sub Render(writer As HtmlTextWriter, tree As RadTreeView, selectedValue As String)
             Dim onDemand As Boolean = ExpandMode = TreeNodeExpandMode.ServerSideCallBack AndAlso Nodes.Count = 0
             writer.AddAttribute("data-value", Value)
             writer.AddAttribute("data-category", Category)
@@ -140,7 +140,7 @@ Namespace Telerik.Web.UI
             Next
             If onDemand Then writer.AddAttribute("data-ondemand", "true")
             If Not Enabled Then writer.AddAttribute("data-disabled", "true")
-            If Value = tree.SelectedValue Then writer.AddAttribute(HtmlTextWriterAttribute.Class, "rtSelected")
+            If Value = selectedValue Then writer.AddAttribute(HtmlTextWriterAttribute.Class, "rtSelected")
             writer.RenderBeginTag(HtmlTextWriterTag.Li)
             writer.AddAttribute(HtmlTextWriterAttribute.Class, "rtToggle")
             writer.RenderBeginTag(HtmlTextWriterTag.Span)
@@ -160,7 +160,7 @@ Namespace Telerik.Web.UI
             writer.RenderEndTag()
             If Nodes.Count > 0 Then
                 If Not Expanded Then writer.AddStyleAttribute(HtmlTextWriterStyle.Display, "none")
-                tree.RenderNodes(writer, Nodes)
+                tree.RenderNodes(writer, Nodes, selectedValue)
             End If
             writer.RenderEndTag()
         End Sub
@@ -202,7 +202,8 @@ Namespace Telerik.Web.UI
 
         Public ReadOnly Property SelectedValue As String
             Get
-                Return If(SelectedNode Is Nothing, "", SelectedNode.Value)
+                Dim node As RadTreeNode = SelectedNode
+                Return If(node Is Nothing, "", node.Value)
             End Get
         End Property
 
@@ -268,7 +269,7 @@ Namespace Telerik.Web.UI
 
         Public Function GetCallbackResult() As String Implements ICallbackEventHandler.GetCallbackResult
             Using text As New StringWriter(), writer As New HtmlTextWriter(text)
-                RenderNodes(writer, _expandedNode.Nodes)
+                RenderNodes(writer, _expandedNode.Nodes, SelectedValue)
                 Return text.ToString()
             End Using
         End Function
@@ -284,16 +285,17 @@ Namespace Telerik.Web.UI
         Protected Overrides Sub RenderContents(writer As HtmlTextWriter)
             writer.AddAttribute(HtmlTextWriterAttribute.Type, "hidden")
             writer.AddAttribute(HtmlTextWriterAttribute.Name, UniqueID)
-            writer.AddAttribute(HtmlTextWriterAttribute.Value, SelectedValue)
+            Dim selected As String = SelectedValue
+            writer.AddAttribute(HtmlTextWriterAttribute.Value, selected)
             writer.RenderBeginTag(HtmlTextWriterTag.Input)
             writer.RenderEndTag()
-            RenderNodes(writer, Nodes)
+            RenderNodes(writer, Nodes, selected)
         End Sub
 
-        Friend Sub RenderNodes(writer As HtmlTextWriter, nodes As RadTreeNodeCollection)
+        Friend Sub RenderNodes(writer As HtmlTextWriter, nodes As RadTreeNodeCollection, selectedValue As String)
             writer.RenderBeginTag(HtmlTextWriterTag.Ul)
             For Each node As RadTreeNode In nodes
-                node.Render(writer, Me)
+                node.Render(writer, Me, selectedValue)
             Next
             writer.RenderEndTag()
         End Sub
