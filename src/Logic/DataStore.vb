@@ -20,22 +20,30 @@ Namespace Passwordstate
             End Get
         End Property
 
+        ''' <summary>The data as this request first read it: the page asks once per list row, so the file is read once.</summary>
         Friend Shared Function Load() As DataSet
+            Dim items As IDictionary = HttpContext.Current.Items
+            If items(FilePath) Is Nothing Then items(FilePath) = ReadFile()
+            Return DirectCast(items(FilePath), DataSet)
+        End Function
+
+        ''' <summary>Reads the file afresh, lets change alter the data and writes it back, with no other reader or writer between.</summary>
+        Friend Shared Sub Update(change As Action(Of DataSet))
+            SyncLock FileLock
+                Dim data As DataSet = ReadFile()
+                change(data)
+                data.WriteXml(FilePath, XmlWriteMode.WriteSchema)
+                HttpContext.Current.Items(FilePath) = data
+            End SyncLock
+        End Sub
+
+        Private Shared Function ReadFile() As DataSet
             SyncLock FileLock
                 Dim data As New DataSet()
                 data.ReadXml(FilePath, XmlReadMode.ReadSchema)
                 Return data
             End SyncLock
         End Function
-
-        ''' <summary>Loads the data, lets change alter it and writes it back, with no other reader or writer between.</summary>
-        Friend Shared Sub Update(change As Action(Of DataSet))
-            SyncLock FileLock
-                Dim data As DataSet = Load()
-                change(data)
-                data.WriteXml(FilePath, XmlWriteMode.WriteSchema)
-            End SyncLock
-        End Sub
 
         Friend Shared Function FindRow(table As DataTable, column As String, value As Integer) As DataRow
             Return table.Rows.Cast(Of DataRow)().FirstOrDefault(Function(row) CInt(row(column)) = value)
