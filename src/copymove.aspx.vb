@@ -241,7 +241,7 @@ Partial Class passwords_Shared_copymove
         For Each dataRow As DataRow In dataTable.Rows
 
             Dim node As New RadTreeNode
-            node.Text = dataRow("PasswordList").ToString()
+            node.Text = HttpUtility.HtmlEncode(dataRow("PasswordList").ToString())
             node.Value = dataRow("PasswordListID").ToString()
 
             If Session("ImpersonatingUser") = "True" And dataRow("PrivatePasswordList") = "True" Then
@@ -281,6 +281,7 @@ Partial Class passwords_Shared_copymove
             End If
 
             node.Attributes.Add("Folder", dataRow("Folder").ToString())
+            node.Attributes.Add("TreePath", dataRow("TreePath").ToString())
             node.Attributes.Add("SiteID", dataRow("SiteID").ToString())
             node.Attributes.Add("PrivatePasswordList", dataRow("PrivatePasswordList").ToString())
             node.Attributes.Add("PropagatePermissions", dataRow("PropagatePermissions").ToString())

@@ -114,10 +114,14 @@ Public Class CopyMoveTests
     Public Sub J5_ExpandingLoadsTheChildrenOnDemand()
         Dim browser As Browser = SignedIn("NavTreeNodeLimit=3")
         Assert.Equal("true", Regex.Match(browser.Html, "<li data-value=""1""[^>]*data-ondemand=""([^""]*)""").Groups(1).Value)
+        Dim data As DataSet = _host.Data()
+        data.Tables("PasswordLists").Rows(1)("PasswordList") = "Web <b>Servers</b>"
+        data.WriteXml(_host.DataFile, XmlWriteMode.WriteSchema)
         Dim children As List(Of TreeNode) = browser.Nodes(browser.Expand("1"))
         Assert.Equal("3,2", String.Join(",", children.Select(Function(n) n.Value)))
         Assert.Equal(("Disabled", "/images/folder_i.png", "M"), (children(0).Category, children(0).Image, children(0).Attributes("permissions")))
-        Assert.Equal(("/images/LookupImages/server.png", "0B"), (children(1).Image, children(1).Attributes("sortseed")))
+        Assert.Equal(("Web <b>Servers</b>", "\Infrastructure", "/images/LookupImages/server.png", "0B"),
+                     (children(1).Text, children(1).Attributes("treepath"), children(1).Image, children(1).Attributes("sortseed")))
         Dim noRights As TreeNode = browser.Nodes(browser.Expand("8")).Single()
         Assert.Equal(("9", "color:Firebrick;", ""), (noRights.Value, noRights.Style, noRights.Attributes("permissions")))
     End Sub
