@@ -46,7 +46,7 @@ Partial Class passwords_Shared_copymove
 
         Dim dataTable As New DataTable
         Dim finalDataSource As List(Of SiteDataItem)
-        Dim selectedNode As RadTreeNode
+        Dim foundNode As RadTreeNode
         Dim RowNumber As Integer = 0
         Dim exactMatchSearchText As Boolean = False
 
@@ -111,89 +111,89 @@ Partial Class passwords_Shared_copymove
             .DataBind()
         End With
 
-        selectedNode = treeView.FindNodeByValue("0")
-        selectedNode.ImageUrl = "~/images/nav-osc.png"
-        selectedNode.Expanded = True
-        selectedNode.ForeColor = Color.DarkGray
-        selectedNode.BackColor = Color.Transparent
-        selectedNode.BorderColor = Color.Transparent
-        selectedNode.Category = "Disabled"
-        selectedNode.Font.Italic = True
+        foundNode = treeView.FindNodeByValue("0")
+        foundNode.ImageUrl = "~/images/nav-osc.png"
+        foundNode.Expanded = True
+        foundNode.ForeColor = Color.DarkGray
+        foundNode.BackColor = Color.Transparent
+        foundNode.BorderColor = Color.Transparent
+        foundNode.Category = "Disabled"
+        foundNode.Font.Italic = True
 
         For Each dataRow As DataRow In dataTable.Rows
 
             RowNumber = RowNumber + 1
 
             '' Set some custom attributes, as they will be helpful later
-            selectedNode = treeView.FindNodeByValue(dataRow("PasswordListID"))
+            foundNode = treeView.FindNodeByValue(dataRow("PasswordListID"))
 
-            selectedNode.Attributes.Add("Folder", dataRow("Folder").ToString())
-            selectedNode.ToolTip = dataRow("Description")
-            selectedNode.Attributes.Add("TreePath", dataRow("TreePath").ToString())
+            foundNode.Attributes.Add("Folder", dataRow("Folder").ToString())
+            foundNode.ToolTip = dataRow("Description")
+            foundNode.Attributes.Add("TreePath", dataRow("TreePath").ToString())
 
             If dataRow("Folder").ToString() = "True" Then
 
-                selectedNode.ImageUrl = "~/images/folder_i.png"
-                selectedNode.ForeColor = Color.DarkGray
-                selectedNode.BackColor = Color.Transparent
-                selectedNode.BorderColor = Color.Transparent
-                selectedNode.Font.Italic = True
-                selectedNode.Category = "Disabled"
-                selectedNode.ToolTip = "Disabled: You cannot copy/move passwords to a Folder - only to Password Lists"
+                foundNode.ImageUrl = "~/images/folder_i.png"
+                foundNode.ForeColor = Color.DarkGray
+                foundNode.BackColor = Color.Transparent
+                foundNode.BorderColor = Color.Transparent
+                foundNode.Font.Italic = True
+                foundNode.Category = "Disabled"
+                foundNode.ToolTip = "Disabled: You cannot copy/move passwords to a Folder - only to Password Lists"
 
             Else
                 If dataRow("ImageFileName").ToString() <> "" Then
-                    selectedNode.ImageUrl = "~/images/LookupImages/" & dataRow("ImageFileName").ToString()
+                    foundNode.ImageUrl = "~/images/LookupImages/" & dataRow("ImageFileName").ToString()
                 Else
-                    selectedNode.ImageUrl = "~/images/bullet_key.png"
+                    foundNode.ImageUrl = "~/images/bullet_key.png"
                 End If
             End If
 
             If Session("PasswordsLoadOnDemand") = "False" Then
-                selectedNode.Expanded = True
+                foundNode.Expanded = True
             Else
-                selectedNode.ExpandMode = TreeNodeExpandMode.ServerSideCallBack
+                foundNode.ExpandMode = TreeNodeExpandMode.ServerSideCallBack
             End If
 
             If FilterCriteria <> "" Then
-                selectedNode.Expanded = True
+                foundNode.Expanded = True
             End If
 
             If Session("CopyMoveForViewAccess") = False And Session("CopyMoveViewAllLists") = False And Session("NavigatedFromAdministration") <> "True" Then
                 If dataRow("Permissions") = "V" Or dataRow("Permissions") = "G" Then
-                    selectedNode.ForeColor = Color.DarkGray
-                    selectedNode.BackColor = Color.Transparent
-                    selectedNode.BorderColor = Color.Transparent
-                    selectedNode.Category = "Disabled"
-                    selectedNode.Font.Italic = True
-                    selectedNode.ToolTip = "Disabled: You do not have Modify or Admin rights to this Password List"
+                    foundNode.ForeColor = Color.DarkGray
+                    foundNode.BackColor = Color.Transparent
+                    foundNode.BorderColor = Color.Transparent
+                    foundNode.Category = "Disabled"
+                    foundNode.Font.Italic = True
+                    foundNode.ToolTip = "Disabled: You do not have Modify or Admin rights to this Password List"
                 End If
             End If
 
             If Session("NavigatedFromAdministration") = "True" And dataRow("Folder").ToString() = "False" Then
-                selectedNode.Enabled = True
-                selectedNode.ToolTip = ""
+                foundNode.Enabled = True
+                foundNode.ToolTip = ""
             End If
 
             ' have to do a check to see if the generic fields between the source and target folders/lists
             If dataRow("Folder").ToString() = "False" Then
                 If PasswordList.CheckCompatibleGenericFieldSettings(Session("PasswordListID"), dataRow("PasswordListID")) = False Then
-                    selectedNode.ForeColor = Color.DarkGray
-                    selectedNode.BackColor = Color.Transparent
-                    selectedNode.BorderColor = Color.Transparent
-                    selectedNode.Category = "Disabled"
-                    selectedNode.Font.Italic = True
-                    selectedNode.ToolTip = "Disabled: Incompatible Generic Fields for copying/moving password records"
+                    foundNode.ForeColor = Color.DarkGray
+                    foundNode.BackColor = Color.Transparent
+                    foundNode.BorderColor = Color.Transparent
+                    foundNode.Category = "Disabled"
+                    foundNode.Font.Italic = True
+                    foundNode.ToolTip = "Disabled: Incompatible Generic Fields for copying/moving password records"
                 End If
             End If
 
             If Session("PrivatePasswordList") = "False" And dataRow("PrivatePasswordList").ToString() = "True" Then
-                selectedNode.ForeColor = Color.DarkGray
-                selectedNode.BackColor = Color.Transparent
-                selectedNode.BorderColor = Color.Transparent
-                selectedNode.Category = "Disabled"
-                selectedNode.Font.Italic = True
-                selectedNode.ToolTip = "Disabled: You cannot copy or move shared passwords credentials into Private Password Lists."
+                foundNode.ForeColor = Color.DarkGray
+                foundNode.BackColor = Color.Transparent
+                foundNode.BorderColor = Color.Transparent
+                foundNode.Category = "Disabled"
+                foundNode.Font.Italic = True
+                foundNode.ToolTip = "Disabled: You cannot copy or move shared passwords credentials into Private Password Lists."
             End If
 
         Next
