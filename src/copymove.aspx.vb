@@ -56,8 +56,8 @@ Partial Class passwords_Shared_copymove
         If (Left(FilterCriteria, 1) = """" And Right(FilterCriteria, 1) = """") Then
             exactMatchSearchText = True
 
-            FilterCriteria = FilterCriteria.TrimStart(New [Char]() {""""c})
-            FilterCriteria = FilterCriteria.TrimEnd(New [Char]() {""""c})
+            FilterCriteria = FilterCriteria.TrimStart(""""c)
+            FilterCriteria = FilterCriteria.TrimEnd(""""c)
         End If
 
         If Session("CopyMoveViewAllLists") = True Or Session("NavigatedFromAdministration") = "True" Then
@@ -209,7 +209,7 @@ Partial Class passwords_Shared_copymove
                     Next
 
                     If HasOKChildNodeCount = 0 Then
-                        RowNumber = RowNumber + -1
+                        RowNumber = RowNumber - 1
                         node.Remove()
                     End If
                     HasOKChildNodeCount = 0
@@ -223,11 +223,7 @@ Partial Class passwords_Shared_copymove
 
     Private Shared Function GetChildNodes(ByVal parentId As String) As DataTable
 
-        Dim treeViewNodes As New DataTable
-
-        treeViewNodes = PasswordList.GetPasswordsChildNodes(parentId)
-
-        Return treeViewNodes
+        Return PasswordList.GetPasswordsChildNodes(parentId)
 
     End Function
 
@@ -374,9 +370,7 @@ Partial Class passwords_Shared_copymove
             Session.Remove("PasswordID")
         End If
 
-        Dim RunOnStartup As String
-        RunOnStartup = "CloseAndRebind();"
-        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "CloseWindow", RunOnStartup.ToString(), True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "CloseWindow", "CloseAndRebind();", True)
 
     End Sub
 
@@ -390,8 +384,8 @@ Partial Class passwords_Shared_copymove
 
         Dim PasswordListID As String = Session("PasswordListID")
 
-        If RadTreeView1.SelectedValue.ToString() <> "" Then
-            PasswordListID = RadTreeView1.SelectedNode.Value.ToString()
+        If RadTreeView1.SelectedValue <> "" Then
+            PasswordListID = RadTreeView1.SelectedNode.Value
         End If
 
         BindToDataSet(RadTreeView1, PasswordListID, RadComboBox1.Text)
@@ -408,8 +402,8 @@ Partial Class passwords_Shared_copymove
 
         Dim PasswordListID As String = Session("PasswordListID")
 
-        If RadTreeView1.SelectedValue.ToString() <> "" Then
-            PasswordListID = RadTreeView1.SelectedNode.Value.ToString()
+        If RadTreeView1.SelectedValue <> "" Then
+            PasswordListID = RadTreeView1.SelectedNode.Value
         End If
 
         BindToDataSet(RadTreeView1, PasswordListID, RadComboBox1.Text)
@@ -423,8 +417,8 @@ Partial Class passwords_Shared_copymove
 
         Dim PasswordListID As String = Session("PasswordListID")
 
-        If RadTreeView1.SelectedValue.ToString() <> "" Then
-            PasswordListID = RadTreeView1.SelectedNode.Value.ToString()
+        If RadTreeView1.SelectedValue <> "" Then
+            PasswordListID = RadTreeView1.SelectedNode.Value
         End If
 
         BindToDataSet(RadTreeView1, 0, RadComboBox1.Text)
