@@ -1,4 +1,4 @@
-''' <summary>The copy/move pop-up driven over HTTP in the host, one test a job (J1-J8 of DESIGN.md), then the rules.</summary>
+''' <summary>The copy/move pop-up driven over HTTP in the host, one test a job, then the rules.</summary>
 Public Class CopyMoveTests
     Implements IClassFixture(Of Host)
 
@@ -24,7 +24,7 @@ Public Class CopyMoveTests
     End Function
 
     <Fact>
-    Public Sub J1_OpensWithStylingAndTheDestinationTree()
+    Public Sub OpensWithStylingAndTheDestinationTree()
         Dim browser As Browser = SignedIn()
         Assert.Contains("<style type=""text/css"">body { margin: 0; }</style>", browser.Html)
         Assert.Equal("0,8,5,1,3,4,2,7,6,10", browser.NodeValues())
@@ -35,14 +35,14 @@ Public Class CopyMoveTests
     End Sub
 
     <Fact>
-    Public Sub J1_NotSignedInIsSentToSignIn()
+    Public Sub NotSignedInIsSentToSignIn()
         Dim response As HttpResponseMessage = New Browser(_host).Open()
         Assert.Equal(HttpStatusCode.Found, response.StatusCode)
         Assert.Equal("/default.aspx?ReturnURL=%2fpasswords%2fshared%2fcopymove.aspx", response.Headers.Location.OriginalString)
     End Sub
 
     <Fact>
-    Public Sub J1_EachDisabledNodeSaysWhy()
+    Public Sub EachDisabledNodeSaysWhy()
         Dim browser As Browser = SignedIn()
         For Each disabled In {("1", "to a Folder"), ("5", "do not have Modify or Admin rights"), ("6", "Incompatible Generic Fields"), ("7", "into Private Password Lists")}
             Dim node As TreeNode = browser.Node(disabled.Item1)
@@ -56,14 +56,14 @@ Public Class CopyMoveTests
     End Sub
 
     <Fact>
-    Public Sub J1_NodeLimitKeepsTheTopLevelsFirst()
+    Public Sub NodeLimitKeepsTheTopLevelsFirst()
         Dim browser As Browser = SignedIn("NavTreeNodeLimit=3")
         Assert.Equal("Passwords Home (max 3 nodes)", browser.Node("0").Text)
         Assert.Equal("0,8,5,1", browser.NodeValues())
     End Sub
 
     <Fact>
-    Public Sub J1_AdminViewListsEveryList()
+    Public Sub AdminViewListsEveryList()
         Dim allLists As Browser = SignedIn("CopyMoveViewAllLists=True")
         Assert.Equal("0,8,9,5,1,3,4,2,7,6,10", allLists.NodeValues())
         Assert.Equal(("", "Help desk accounts"), (allLists.Node("5").Category, allLists.Node("5").Title))
@@ -73,7 +73,7 @@ Public Class CopyMoveTests
     End Sub
 
     <Fact>
-    Public Sub J2_PasswordWithResetTasksCanOnlyBeMoved()
+    Public Sub PasswordWithResetTasksCanOnlyBeMoved()
         Dim browser As Browser = SignedIn("PasswordID=2")
         Assert.Contains("<div id=""PasswordResetsNotification"">", browser.Html)
         Assert.Contains("Password Reset tasks", browser.Html)
@@ -82,7 +82,7 @@ Public Class CopyMoveTests
     End Sub
 
     <Fact>
-    Public Sub J3_TypingInTheSearchBoxFiltersTheTree()
+    Public Sub TypingInTheSearchBoxFiltersTheTree()
         Dim browser As Browser = SignedIn()
         browser.PostBack("RadComboBox1", "RadComboBox1=SERVERS")
         Assert.Equal("0,2,4", browser.NodeValues())
@@ -90,7 +90,7 @@ Public Class CopyMoveTests
     End Sub
 
     <Fact>
-    Public Sub J3_SearchIconFindsQuotedNamesExactlyAndDropsEmptyFolders()
+    Public Sub SearchIconFindsQuotedNamesExactlyAndDropsEmptyFolders()
         Dim browser As Browser = SignedIn()
         browser.PostBack("", "RadComboBox1=""web servers""", "SearchButton.x=1", "SearchButton.y=1")
         Assert.Equal("0,2", browser.NodeValues())
@@ -101,7 +101,7 @@ Public Class CopyMoveTests
     End Sub
 
     <Fact>
-    Public Sub J4_EraseIconBringsBackTheWholeTree()
+    Public Sub EraseIconBringsBackTheWholeTree()
         Dim browser As Browser = SignedIn()
         browser.PostBack("RadComboBox1", "RadComboBox1=servers")
         browser.PostBack("", "EraseButton.x=1", "EraseButton.y=1")
@@ -111,7 +111,7 @@ Public Class CopyMoveTests
     End Sub
 
     <Fact>
-    Public Sub J5_ExpandingLoadsTheChildrenOnDemand()
+    Public Sub ExpandingLoadsTheChildrenOnDemand()
         Dim browser As Browser = SignedIn("NavTreeNodeLimit=3")
         Assert.Equal("true", Regex.Match(browser.Html, "<li data-value=""1""[^>]*data-ondemand=""([^""]*)""").Groups(1).Value)
         Dim data As DataSet = _host.Data()
@@ -127,7 +127,7 @@ Public Class CopyMoveTests
     End Sub
 
     <Fact>
-    Public Sub J6_NodesCarryWhatThePageScriptTakesIntoTheHiddenFields()
+    Public Sub NodesCarryWhatThePageScriptTakesIntoTheHiddenFields()
         Dim browser As Browser = SignedIn()
         Dim list As TreeNode = browser.Node("4")
         Assert.Equal(("4", "", "Database Servers", "\Infrastructure\Linux"), (list.Value, list.Category, list.Text, list.Attributes("treepath")))
@@ -138,7 +138,7 @@ Public Class CopyMoveTests
     End Sub
 
     <Fact>
-    Public Sub J7_SaveMovesThePasswordAndClosesTheWindow()
+    Public Sub SaveMovesThePasswordAndClosesTheWindow()
         Dim browser As Browser = SignedIn()
         browser.PostBack("SaveButton", "CopyMoveRadioList=Move", "ClickedNodeValue=2", "ClickedNodeText=Web Servers", "ClickedNodeTreePath=\Infrastructure")
         Assert.Contains("CloseAndRebind();", browser.Html)
@@ -150,7 +150,7 @@ Public Class CopyMoveTests
     End Sub
 
     <Fact>
-    Public Sub J7_CopyMakesANewRecordAndCopyAndLinkLinksIt()
+    Public Sub CopyMakesANewRecordAndCopyAndLinkLinksIt()
         Dim browser As Browser = SignedIn()
         browser.PostBack("SaveButton", "CopyMoveRadioList=Copy", "ClickedNodeValue=4", "ClickedNodeText=Database Servers", "ClickedNodeTreePath=\Infrastructure\Linux")
         SignedIn().PostBack("SaveButton", "ClickedNodeValue=2", "ClickedNodeText=Web Servers", "ClickedNodeTreePath=\Infrastructure")
@@ -162,7 +162,7 @@ Public Class CopyMoveTests
     End Sub
 
     <Fact>
-    Public Sub J7_SaveWithNoDestinationAlertsAndChangesNothing()
+    Public Sub SaveWithNoDestinationAlertsAndChangesNothing()
         Dim browser As Browser = SignedIn()
         browser.PostBack("SaveButton", "CopyMoveRadioList=Move")
         Assert.Contains("alert('You must first select a destination Password List.');", browser.Html)
@@ -173,7 +173,7 @@ Public Class CopyMoveTests
     End Sub
 
     <Fact>
-    Public Sub J7_SaveFromPasswordsHomeRefreshesItAndPutsTheFolderBack()
+    Public Sub SaveFromPasswordsHomeRefreshesItAndPutsTheFolderBack()
         Dim browser As New Browser(_host)
         browser.SignIn("PasswordFolderID=8").Open("NavFrom=PasswordsHome")
         browser.PostBack("SaveButton", "ClickedNodeValue=2", "ClickedNodeText=Web Servers", "ClickedNodeTreePath=\Infrastructure")
@@ -184,7 +184,7 @@ Public Class CopyMoveTests
     End Sub
 
     <Fact>
-    Public Sub J8_CancelClosesTheWindowAndFromPasswordsHomePutsTheFolderBack()
+    Public Sub CancelClosesTheWindowAndFromPasswordsHomePutsTheFolderBack()
         Dim browser As New Browser(_host)
         browser.SignIn("PasswordFolderID=8").Open("NavFrom=PasswordsHome")
         browser.PostBack("CancelButton", "ClickedNodeValue=2")
